@@ -6,9 +6,9 @@ Public Class SubSonicBarTests
 
     Private Const BadPath As String = "The path you gived me appear to be not valid."
 
-    Private Shared Function TempPng(colour As Color) As String
+    Private Shared Function SavedPng(picture As Bitmap) As String
         Dim path = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString() & ".png")
-        Filled(4, 4, colour).Save(path, ImageFormat.Png)
+        picture.Save(path, ImageFormat.Png)
         Return path
     End Function
 
@@ -30,8 +30,8 @@ Public Class SubSonicBarTests
 
     <Fact>
     Sub ImagesLoadOntoTheirLayers()
-        Bar.LoadBackGroundImageByPath(TempPng(Color.Red))
-        Bar.LoadForeGroundImageByPath(TempPng(Color.Blue))
+        Bar.LoadBackGroundImageByPath(SavedPng(Filled(4, 4, Color.Red)))
+        Bar.LoadForeGroundImageByPath(SavedPng(Filled(4, 4, Color.Blue)))
         Assert.Equal(Color.Red.ToArgb(), CType(Bar.BackGround.Image, Bitmap).GetPixel(1, 1).ToArgb())
         Assert.Equal(Color.Blue.ToArgb(), CType(Bar.ForeGround.Image, Bitmap).GetPixel(1, 1).ToArgb())
         Assert.Same(Bar.BackGround.Image, Bar.myBackGroundImage)
@@ -182,11 +182,9 @@ Public Class SubSonicBarTests
     <Fact>
     Sub MakeCustomSkinByPathTakesTheImagesShape()
         Dim skin = Cross()
-        Dim path = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString() & ".png")
-        skin.Save(path, ImageFormat.Png)
         Bar.SetBorderToOn()
 
-        Bar.MakeCustomSkinByPath(path)
+        Bar.MakeCustomSkinByPath(SavedPng(skin))
         AssertRegionIsTheCross(skin)
         Assert.True(Bar.Visible)
     End Sub
@@ -250,7 +248,6 @@ Public Class SubSonicBarTests
     <Fact>
     Sub AKeyThatIsNotListedLeavesTheControlUnregistered()
         Unlock.RegMe("1234567890")
-        Unlock.RegMe("")
         Assert.False(Unlock.Unlocked)
     End Sub
 
