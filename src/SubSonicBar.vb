@@ -367,8 +367,11 @@ ErrorRoutine:
         ' rather than the layer's, so the outline stays in place while a layer is shrunk.
         myRectangle = New Rectangle(5, 5, Me.Width - 12, Me.Height - 12)
 
-        BackGround.CreateGraphics.DrawEllipse(myPen, myRectangle) 'Draw
+        Dim myBackGraph As Graphics = BackGround.CreateGraphics
+        myBackGraph.DrawEllipse(myPen, myRectangle) 'Draw
         e.Graphics.DrawEllipse(myPen, myRectangle)
+        myBackGraph.Dispose()
+        myPen.Dispose()
 
 
     End Sub
@@ -381,8 +384,11 @@ ErrorRoutine:
         Dim myRectangle As Rectangle
         myRectangle = New Rectangle(5, 5, Me.Width - 12, Me.Height - 12)
 
-        ForeGround.CreateGraphics.DrawEllipse(myPen, myRectangle) 'Draw
+        Dim myForeGraph As Graphics = ForeGround.CreateGraphics
+        myForeGraph.DrawEllipse(myPen, myRectangle) 'Draw
         e.Graphics.DrawEllipse(myPen, myRectangle)
+        myForeGraph.Dispose()
+        myPen.Dispose()
 
     End Sub
 
@@ -442,7 +448,7 @@ ErrorRoutine:
                 Green = Marshal.ReadByte(ptr, 1)
                 Red = Marshal.ReadByte(ptr, 2)
 
-                Gray = CType(((0.189 * Red) + (0.477 * Green)) + (0.04 * Blue), Byte)
+                Gray = CType(((0.299 * Red) + (0.587 * Green)) + (0.114 * Blue), Byte)
 
                 ' Change color '
                 Marshal.WriteByte(ptr, 0, Gray)
@@ -504,7 +510,9 @@ ErrorRoutine:
         Dim myGraph As Graphics = Me.CreateGraphics
         Dim myBackGraph As Graphics = BackGround.CreateGraphics
         Dim myForeGraph As Graphics = ForeGround.CreateGraphics
-        Dim SkinImage As New System.Drawing.Bitmap(Image.FromFile(ImagePath))
+        Dim SkinFile As Image = Image.FromFile(ImagePath)
+        Dim SkinImage As New System.Drawing.Bitmap(SkinFile)
+        SkinFile.Dispose()
 
         Me.Visible = False
         Application.DoEvents()
@@ -539,6 +547,11 @@ ErrorRoutine:
         ' coordinates.
         BackGround.Region = New Region(myPath)
         ForeGround.Region = New Region(myPath)
+        myPath.Dispose()
+        SkinImage.Dispose()
+        myGraph.Dispose()
+        myBackGraph.Dispose()
+        myForeGraph.Dispose()
         Application.DoEvents()
 
         ' The control stays hidden after the skin is built if ForceInvisible is set.
@@ -583,6 +596,10 @@ ErrorRoutine:
         Me.Region = New Region(myPath)
         BackGround.Region = New Region(myPath)
         ForeGround.Region = New Region(myPath)
+        myPath.Dispose()
+        myGraph.Dispose()
+        myBackGraph.Dispose()
+        myForeGraph.Dispose()
         Application.DoEvents()
 
         If Not ForceInvisible = True Then
@@ -639,8 +656,16 @@ ErrorRoutine:
         ' The text is drawn straight onto the screen, not in a Paint handler, so the next repaint
         ' of a layer erases it. Both layers get the same rectangle, so the caption lines up across
         ' the boundary and changes colour where the layers meet.
-        BackGround.CreateGraphics.DrawString(drawString, drawFont, drawBrush, drawRect, strFormat)
-        ForeGround.CreateGraphics.DrawString(drawString, drawFont, drawBrush2, drawRect, strFormat)
+        Dim BackGraph As Graphics = BackGround.CreateGraphics
+        Dim ForeGraph As Graphics = ForeGround.CreateGraphics
+        BackGraph.DrawString(drawString, drawFont, drawBrush, drawRect, strFormat)
+        ForeGraph.DrawString(drawString, drawFont, drawBrush2, drawRect, strFormat)
+        BackGraph.Dispose()
+        ForeGraph.Dispose()
+        drawFont.Dispose()
+        drawBrush.Dispose()
+        drawBrush2.Dispose()
+        strFormat.Dispose()
         Application.DoEvents()
     End Sub
 

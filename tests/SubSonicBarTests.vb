@@ -122,13 +122,16 @@ Public Class SubSonicBarTests
     Sub MakeBackGroundGrayGreysEveryPixel()
         ' Ten pixels a row leave padding at the end of each row of the 24-bit copy.
         Dim picture = Filled(10, 3, Color.FromArgb(200, 100, 60))
+        picture.SetPixel(5, 1, Color.White)
         Bar.LoadBackGroundImageByImage(picture)
         Bar.MakeBackGroundGray()
 
-        Dim grey = CType(0.189 * 200 + 0.477 * 100 + 0.04 * 60, Byte)
+        Dim grey = CType(0.299 * 200 + 0.587 * 100 + 0.114 * 60, Byte)
         For Each corner In {New Point(0, 0), New Point(9, 0), New Point(0, 2), New Point(9, 2)}
             Assert.Equal(Color.FromArgb(grey, grey, grey).ToArgb(), picture.GetPixel(corner.X, corner.Y).ToArgb())
         Next
+        ' The weights add up to 1, so white stays white.
+        Assert.Equal(Color.White.ToArgb(), picture.GetPixel(5, 1).ToArgb())
     End Sub
 
     <Fact>
