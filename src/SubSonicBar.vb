@@ -427,9 +427,8 @@ ErrorRoutine:
             ' Indexed 8-bit images are left unchanged. The caller ignores the return value.
             Return Nothing
         End If
-        Dim newBmp As Bitmap = bmp
         ' Lock the bitmap's bits.  
-        bmData = newBmp.LockBits( _
+        bmData = bmp.LockBits( _
                New Rectangle(0, 0, bmp.Width, bmp.Height), _
                Imaging.ImageLockMode.ReadWrite, Imaging.PixelFormat.Format24bppRgb)
         ' Get the address of the first line.
