@@ -628,16 +628,14 @@ ErrorRoutine:
         Dim drawBrush As New System.Drawing.SolidBrush(drawColor1)
         Dim drawBrush2 As New System.Drawing.SolidBrush(drawColor2)
 
-        Dim myX As Single
         Dim myY As Single
         Dim myW As Single
         Dim myH As Single
 
-        myX = CType(Me.Width / 3, Single)
         ' A 24-pixel band centred vertically: on a 40-pixel-high bar it spans 8 to 32.
         myY = CType(Me.Height / 2 - 12, Single)
-        myW = CType(Me.Width, Single)
-        myH = CType(24, Single)
+        myW = Me.Width
+        myH = 24
 
         Dim drawRect As New System.Drawing.RectangleF(0, myY, myW, myH)
         Dim strFormat As New System.Drawing.StringFormat
